@@ -69,7 +69,7 @@ Module Module1
                 End If
 
                 'ファイルをクリップボードにセット（ファイルのフルパス）
-                Clipboard.SetText(String.Join(vbNewLine, lst_file.ToArray) + blank + String.Join(vbNewLine, lst_folder.ToArray))
+                Clipboard.SetDataObject(String.Join(vbNewLine, lst_file.ToArray) + blank + String.Join(vbNewLine, lst_folder.ToArray), True)
 
             ElseIf LCase(Application.ExecutablePath).Contains("windowexecopypathsub.exe") Then
 
@@ -91,7 +91,7 @@ Module Module1
                 End If
 
                 'ファイルをクリップボードにセット（ファイルのフルパス）
-                Clipboard.SetText(String.Join(vbNewLine, lst_file.ToArray))
+                Clipboard.SetDataObject(String.Join(vbNewLine, lst_file.ToArray), True)
 
             ElseIf LCase(Application.ExecutablePath).Contains("windowexecopypathsearch.exe") Then
 
@@ -129,7 +129,7 @@ Module Module1
                 End If
 
                 'ファイルをクリップボードにセット（ファイルのフルパス）
-                Clipboard.SetText(String.Join(vbNewLine, lst_file.ToArray))
+                Clipboard.SetDataObject(String.Join(vbNewLine, lst_file.ToArray), True)
 
             ElseIf LCase(Application.ExecutablePath).Contains("windowexerename.exe") Then
 
@@ -218,7 +218,7 @@ Module Module1
                     blank = vbNewLine
                 End If
 
-                Clipboard.SetText(String.Join(vbNewLine, lst_file.ToArray) + blank + String.Join(vbNewLine, lst_folder.ToArray))
+                Clipboard.SetDataObject(String.Join(vbNewLine, lst_file.ToArray) + blank + String.Join(vbNewLine, lst_folder.ToArray), True)
 
             End If
 
