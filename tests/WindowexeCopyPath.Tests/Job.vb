@@ -48,21 +48,17 @@ Module Job
     ''' </summary>
     Function Dismiss(ByVal p As Process) As (Clipboard As String, Message As String)
         Focus("WindowexeCopyPath")
-        Dim before As String = ClipboardText()
+        Dim before As String = Clipboard.GetText()
         Xdotool("key ctrl+c")
         Dim message As String = before
         For i As Integer = 1 To 50
             If message <> before Then Exit For
             Threading.Thread.Sleep(100)
-            message = ClipboardText()
+            message = Clipboard.GetText()
         Next
         Xdotool("key Return")
         Ended(p)
         Return (before, message)
-    End Function
-
-    Function ClipboardText() As String
-        Return Clipboard.GetText()
     End Function
 
     ''' <summary>

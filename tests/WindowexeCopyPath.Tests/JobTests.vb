@@ -45,21 +45,21 @@ Public Class JobTests
     Sub CopyPathPutsFoldersFirstThenFilesEachSorted()
         Dim dir As String = Tree("a.txt", "b.txt", "sub/")
         Run("windowexecopypath.exe", Path.Combine(dir, "b.txt"), Path.Combine(dir, "sub"), Path.Combine(dir, "a.txt"))
-        Assert.Equal(Path.Combine(dir, "sub") & vbCrLf & Path.Combine(dir, "a.txt") & vbCrLf & Path.Combine(dir, "b.txt"), ClipboardText())
+        Assert.Equal(Path.Combine(dir, "sub") & vbCrLf & Path.Combine(dir, "a.txt") & vbCrLf & Path.Combine(dir, "b.txt"), Clipboard.GetText())
     End Sub
 
     <Fact>
     Sub CopyNamePutsFolderNamesFirstThenFileNamesEachSorted()
         Dim dir As String = Tree("a.txt", "b.txt", "sub/")
         Run("windowexecopyname.exe", Path.Combine(dir, "b.txt"), Path.Combine(dir, "sub"), Path.Combine(dir, "a.txt"))
-        Assert.Equal("sub" & vbCrLf & "a.txt" & vbCrLf & "b.txt", ClipboardText())
+        Assert.Equal("sub" & vbCrLf & "a.txt" & vbCrLf & "b.txt", Clipboard.GetText())
     End Sub
 
     <Fact>
     Sub CopyPathSubListsEveryFileUnderTheFolders()
         Dim dir As String = Tree("one/x.txt", "one/n/y", "one/n/m/z.txt", "two/w.txt", "two/k/v.txt")
         Run("windowexecopypathsub.exe", Path.Combine(dir, "two"), Path.Combine(dir, "one"))
-        Assert.Equal(Sorted(Directory.GetFiles(dir, "*", SearchOption.AllDirectories)), Sorted(Split(ClipboardText(), vbCrLf)))
+        Assert.Equal(Sorted(Directory.GetFiles(dir, "*", SearchOption.AllDirectories)), Sorted(Split(Clipboard.GetText(), vbCrLf)))
     End Sub
 
     <Fact>
@@ -85,9 +85,9 @@ Public Class JobTests
     Sub SearchCopiesFilesOfTheExtensionOrWithThePartOfTheName()
         Dim dir As String = Tree(SearchTree)
         Ended(Search(dir, ".txt"))
-        Assert.Equal(Sorted({Path.Combine(dir, "a.txt"), Path.Combine(dir, "sub/B.TXT")}), Sorted(Split(ClipboardText(), vbCrLf)))
+        Assert.Equal(Sorted({Path.Combine(dir, "a.txt"), Path.Combine(dir, "sub/B.TXT")}), Sorted(Split(Clipboard.GetText(), vbCrLf)))
         Ended(Search(dir, "rEp"))
-        Assert.Equal(Path.Combine(dir, "report.docx"), ClipboardText())
+        Assert.Equal(Path.Combine(dir, "report.docx"), Clipboard.GetText())
     End Sub
 
     <Fact>
@@ -95,7 +95,7 @@ Public Class JobTests
         Dim dir As String = Tree(SearchTree)
         PutOnClipboard("before")
         Ended(Search(dir, ""))
-        Assert.Equal("before", ClipboardText())
+        Assert.Equal("before", Clipboard.GetText())
         Dim shown = Dismiss(Search(dir, "zzz"))
         Assert.Contains("Nothing", shown.Message)
         Assert.Equal("before", shown.Clipboard)
