@@ -24,9 +24,6 @@ Module Module1
 
         If args.Length > 1 Then
 
-            '変数sb作成
-            Dim sb As New Text.StringBuilder()
-
             Dim count As Integer = 0
             Dim args_sort As New List(Of String)
 
@@ -155,7 +152,6 @@ Module Module1
                                 Try
 
 
-                                    Dim cFile As New IO.FileInfo(fn)
                                     ' RenameFile takes a bare name, so the file stays in its own
                                     ' folder.
                                     My.Computer.FileSystem.RenameFile(fn, new_fn + extension)
@@ -169,7 +165,6 @@ Module Module1
                             Else
 
                                 Try
-                                    Dim cFile As New IO.FileInfo(fn)
                                     My.Computer.FileSystem.RenameFile(fn, new_fn + "_" + dtNow.ToString("yyyy_MM_dd_HH_mm_ss") + extension)
                                 Catch ex As Exception
                                     MsgBox(ex.Message)
@@ -180,7 +175,7 @@ Module Module1
                         ElseIf IO.Directory.Exists(fn) Then
 
                             Dim tmp As String() = Split(fn, "\")
-                            Dim dirnm As String = tmp(tmp.Length - 1).ToString()
+                            Dim dirnm As String = tmp(tmp.Length - 1)
 
                             Dim reg As New Text.RegularExpressions.Regex("_\d{4}_\d{2}_\d{2}_\d{2}_\d{2}_\d{2}$")
                             If reg.IsMatch(fn) Then
