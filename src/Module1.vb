@@ -48,12 +48,12 @@ Module Module1
                 '実行パスがwindowexecopypath.exeが含まれていれば
 
                 For Each fn As String In args_sort
-                    ' Existing files go into lst_folder and every other path into lst_file, so
-                    ' folders are listed first and files after them.
+                    ' Every path that is not an existing file counts as a folder. Folders are
+                    ' listed first and files after them.
                     If IO.File.Exists(fn) Then
-                        lst_folder.Add(fn)
-                    Else
                         lst_file.Add(fn)
+                    Else
+                        lst_folder.Add(fn)
                     End If
                 Next
 
@@ -66,7 +66,7 @@ Module Module1
                 End If
 
                 'ファイルをクリップボードにセット（ファイルのフルパス）
-                Clipboard.SetDataObject(String.Join(vbNewLine, lst_file.ToArray) + blank + String.Join(vbNewLine, lst_folder.ToArray), True)
+                Clipboard.SetDataObject(String.Join(vbNewLine, lst_folder.ToArray) + blank + String.Join(vbNewLine, lst_file.ToArray), True)
 
             ElseIf LCase(Application.ExecutablePath).Contains("windowexecopypathsub.exe") Then
 
@@ -201,9 +201,9 @@ Module Module1
                 ' mode but copies names only.
                 For Each fn As String In args_sort
                     If IO.File.Exists(fn) Then
-                        lst_folder.Add(IO.Path.GetFileName(fn))
-                    Else
                         lst_file.Add(IO.Path.GetFileName(fn))
+                    Else
+                        lst_folder.Add(IO.Path.GetFileName(fn))
                     End If
                 Next
 
@@ -213,7 +213,7 @@ Module Module1
                     blank = vbNewLine
                 End If
 
-                Clipboard.SetDataObject(String.Join(vbNewLine, lst_file.ToArray) + blank + String.Join(vbNewLine, lst_folder.ToArray), True)
+                Clipboard.SetDataObject(String.Join(vbNewLine, lst_folder.ToArray) + blank + String.Join(vbNewLine, lst_file.ToArray), True)
 
             End If
 
